@@ -95,7 +95,7 @@ Public Class UtenteAbilitazioni
         Me._dtAbilitazioniUtente.Load(dr)
         Me._dtAbilitazioniUtente.TableName = UtenteAbilitazioni.TableName
         ' Rows are looked up by the section code as its decimal number, as in
-        ' TipoGestione.ToString("D"), so a section with value 5 is found under "5".
+        ' CodiciGestione.ToString("D"), so a section with value 5 is found under "5".
         Me._dtAbilitazioniUtente.PrimaryKey = {Me._dtAbilitazioniUtente.Columns(TableField_CodGestione)}
         mssql = Nothing
 
@@ -113,7 +113,7 @@ Public Class UtenteAbilitazioni
         Me._dtAbilitazioniUtente.AcceptChanges()
     End Sub
 
-    Public Function GetCodAbilitazione(CodiceGestione As Gestioni.TipoGestione) As Boolean
+    Public Function GetCodAbilitazione(CodiceGestione As Gestioni.CodiciGestione) As Boolean
         Dim dr As DataRow
 
         dr = Me._dtAbilitazioniUtente.Rows.Find(CodiceGestione.ToString("D"))
@@ -137,7 +137,7 @@ Public Class UtenteAbilitazioni
         End With
     End Function
 
-    Public Sub SetCodAbilitazione(CodiceGestione As Gestioni.TipoGestione, CodAbilitazione As Boolean)
+    Public Sub SetCodAbilitazione(CodiceGestione As Gestioni.CodiciGestione, CodAbilitazione As Boolean)
         Dim dr As DataRow
 
         dr = Me._dtAbilitazioniUtente.Rows.Find(CodiceGestione.ToString("D"))
@@ -149,7 +149,7 @@ Public Class UtenteAbilitazioni
 
     End Sub
 
-    Public Function GetFlagGestione(CodiceGestione As Gestioni.TipoGestione, Index As Integer) As String
+    Public Function GetFlagGestione(CodiceGestione As Gestioni.CodiciGestione, Index As Integer) As String
         Dim Flags() As String
         Dim Risultato As String
         Dim Value As Object
@@ -188,7 +188,7 @@ Public Class UtenteAbilitazioni
         Return Risultato
     End Function
 
-    Public Sub SetFlagGestione(CodiceGestione As Gestioni.TipoGestione,
+    Public Sub SetFlagGestione(CodiceGestione As Gestioni.CodiciGestione,
                                Index As Integer,
                                Valore As String)
         Dim Flags() As String
