@@ -4,36 +4,36 @@
 -- with @parameters; a result whose columns are named @parameter gives the output parameters.
 
 CREATE TABLE Configurazioni (IDConf INTEGER PRIMARY KEY, CodTipo INT NOT NULL, Codice VARCHAR(10) NOT NULL,
-    Descrizione TEXT, DescrEstesa TEXT, Valore TEXT, ValoreNum BIGINT NOT NULL DEFAULT 0, ValoreBinary BLOB,
+    Descrizione NVARCHAR, DescrEstesa NVARCHAR, Valore NVARCHAR, ValoreNum BIGINT NOT NULL DEFAULT 0, ValoreBinary VARBINARY,
     TimeStampCol ROWVERSION DEFAULT (randomblob(8)), UNIQUE (CodTipo, Codice));
 
-CREATE TABLE Modulo (IDModulo INTEGER PRIMARY KEY, Descrizione TEXT, Ordinamento INT);
+CREATE TABLE Modulo (IDModulo INTEGER PRIMARY KEY, Descrizione NVARCHAR, Ordinamento INT);
 CREATE TABLE Gestioni (IDGestione INTEGER PRIMARY KEY, IDModulo INT REFERENCES Modulo, Codice INT NOT NULL UNIQUE,
-    Descrizione TEXT, CodAbilitazione BLOB, TimeStampCol ROWVERSION DEFAULT (randomblob(8)));
+    Descrizione NVARCHAR, CodAbilitazione VARBINARY, TimeStampCol ROWVERSION DEFAULT (randomblob(8)));
 CREATE VIEW viewGestioni AS SELECT g.IDGestione, g.IDModulo, g.Codice, g.Descrizione, g.CodAbilitazione,
     m.Descrizione AS DescrModulo, m.Ordinamento FROM Gestioni g JOIN Modulo m ON m.IDModulo = g.IDModulo;
 
-CREATE TABLE InfoComuni (IDInfoComune INTEGER PRIMARY KEY, CodTipo SMALLINT, Codice SMALLINT, Descrizione TEXT);
-CREATE TABLE InfoComuni_EN (IDInfoComune INTEGER PRIMARY KEY, CodTipo SMALLINT, Codice SMALLINT, Descrizione TEXT);
-CREATE TABLE LocGridStrings (Codice BIGINT PRIMARY KEY, Testo TEXT);
-CREATE TABLE LocGridStrings_EN (Codice BIGINT PRIMARY KEY, Testo TEXT);
-CREATE TABLE LocStrings (Codice BIGINT PRIMARY KEY, Testo TEXT);
-CREATE TABLE LocStrings_EN (Codice BIGINT PRIMARY KEY, Testo TEXT);
+CREATE TABLE InfoComuni (IDInfoComune INTEGER PRIMARY KEY, CodTipo SMALLINT, Codice SMALLINT, Descrizione NVARCHAR);
+CREATE TABLE InfoComuni_EN (IDInfoComune INTEGER PRIMARY KEY, CodTipo SMALLINT, Codice SMALLINT, Descrizione NVARCHAR);
+CREATE TABLE LocGridStrings (Codice BIGINT PRIMARY KEY, Testo NVARCHAR);
+CREATE TABLE LocGridStrings_EN (Codice BIGINT PRIMARY KEY, Testo NVARCHAR);
+CREATE TABLE LocStrings (Codice BIGINT PRIMARY KEY, Testo NVARCHAR);
+CREATE TABLE LocStrings_EN (Codice BIGINT PRIMARY KEY, Testo NVARCHAR);
 
-CREATE TABLE Nazione (IDNazione INTEGER PRIMARY KEY, Descrizione TEXT, SiglaEstesa TEXT, Sigla TEXT, Predefinito BIT NOT NULL DEFAULT 0,
+CREATE TABLE Nazione (IDNazione INTEGER PRIMARY KEY, Descrizione NVARCHAR, SiglaEstesa NVARCHAR, Sigla NVARCHAR, Predefinito BIT NOT NULL DEFAULT 0,
     TimeStampCol ROWVERSION DEFAULT (randomblob(8)));
 
-CREATE TABLE TPPos_ToolbarComandi (IDComando INTEGER PRIMARY KEY, Comando TEXT, Parametri TEXT, StileEsecuzione SMALLINT,
-    TempoAttesa SMALLINT, Posizione TINYINT, Descrizione TEXT, ToolTip TEXT, Icona TEXT, FLAttivo BIT, FLAttendiTermine BIT,
-    WaitMsg TEXT, FLOnlyAdmin BIT, TimeStampCol ROWVERSION DEFAULT (randomblob(8)));
+CREATE TABLE TPPos_ToolbarComandi (IDComando INTEGER PRIMARY KEY, Comando NVARCHAR, Parametri NVARCHAR, StileEsecuzione SMALLINT,
+    TempoAttesa SMALLINT, Posizione TINYINT, Descrizione NVARCHAR, ToolTip NVARCHAR, Icona NVARCHAR, FLAttivo BIT, FLAttendiTermine BIT,
+    WaitMsg NVARCHAR, FLOnlyAdmin BIT, TimeStampCol ROWVERSION DEFAULT (randomblob(8)));
 CREATE VIEW viewTPPos_ToolbarComandi AS SELECT *, CASE StileEsecuzione WHEN 0 THEN 'Nascosto' WHEN 1 THEN 'Normale'
     WHEN 2 THEN 'Ridotto a icona' WHEN 3 THEN 'Ingrandito' WHEN 4 THEN 'Normale senza attivazione'
     WHEN 6 THEN 'Ridotto a icona senza attivazione' END AS DescrStileEsecuzione FROM TPPos_ToolbarComandi;
 
-CREATE TABLE Utente (IDUtente INTEGER PRIMARY KEY, Nome TEXT COLLATE NOCASE NOT NULL, Password TEXT, FLAttivo BIT,
-    FLIsAdmin BIT, FLShowToolbarComandi BIT, IDPVVisioneDati TEXT, Nota TEXT, TimeStampCol ROWVERSION DEFAULT (randomblob(8)));
+CREATE TABLE Utente (IDUtente INTEGER PRIMARY KEY, Nome NVARCHAR COLLATE NOCASE NOT NULL, Password NVARCHAR, FLAttivo BIT,
+    FLIsAdmin BIT, FLShowToolbarComandi BIT, IDPVVisioneDati NVARCHAR, Nota NVARCHAR, TimeStampCol ROWVERSION DEFAULT (randomblob(8)));
 CREATE TABLE Utente_Abilitazioni (IDUtente INT NOT NULL REFERENCES Utente, IDGestione INT NOT NULL REFERENCES Gestioni,
-    CodAbilitazione BIT, Flags TEXT, TimeStampCol ROWVERSION DEFAULT (randomblob(8)), PRIMARY KEY (IDUtente, IDGestione));
+    CodAbilitazione BIT, Flags NVARCHAR, TimeStampCol ROWVERSION DEFAULT (randomblob(8)), PRIMARY KEY (IDUtente, IDGestione));
 CREATE VIEW viewUtente_Abilitazioni AS SELECT ua.IDUtente, ua.IDGestione, g.Codice AS CodGestione,
     ua.CodAbilitazione AS CodAbilitazioneEncoded, ua.Flags, ua.TimeStampCol
     FROM Utente_Abilitazioni ua JOIN Gestioni g ON g.IDGestione = ua.IDGestione;
@@ -51,7 +51,7 @@ CREATE TRIGGER UtenteTimeStamp AFTER UPDATE ON Utente BEGIN
 CREATE TRIGGER UtenteAbilitazioniTimeStamp AFTER UPDATE ON Utente_Abilitazioni BEGIN
     UPDATE Utente_Abilitazioni SET TimeStampCol = randomblob(8) WHERE rowid = NEW.rowid; END;
 
-CREATE TABLE StoredProcedure (Name TEXT PRIMARY KEY COLLATE NOCASE, Body TEXT NOT NULL);
+CREATE TABLE StoredProcedure (Name NVARCHAR PRIMARY KEY COLLATE NOCASE, Body NVARCHAR NOT NULL);
 
 INSERT INTO StoredProcedure VALUES ('uspInsUtente', '
     INSERT INTO Utente (Nome, Password, FLAttivo, FLIsAdmin, FLShowToolbarComandi, Nota)
@@ -123,8 +123,8 @@ UPDATE Gestioni SET CodAbilitazione = ENCRYPTBYPASSPHRASE(CAST(Codice AS TEXT), 
 
 INSERT INTO InfoComuni (CodTipo, Codice, Descrizione) VALUES (1, 1, 'Pezzi '), (1, 2, 'Chilogrammi');
 INSERT INTO InfoComuni_EN (CodTipo, Codice, Descrizione) VALUES (1, 1, 'Pieces'), (1, 2, 'Kilograms');
-INSERT INTO LocStrings VALUES (1, 'Importazione terminata'), (9004000001, 'Operazione completata.<CRLF>Continuare?');
-INSERT INTO LocStrings_EN VALUES (1, 'Import completed'), (9004000001, 'Operation completed.<CRLF>Continue?');
+INSERT INTO LocStrings VALUES (1, 'Importazione terminata'), (90040000000001, 'Operazione completata.<CRLF>Continuare?');
+INSERT INTO LocStrings_EN VALUES (1, 'Import completed'), (90040000000001, 'Operation completed.<CRLF>Continue?');
 INSERT INTO LocGridStrings VALUES (850000000001, 'Nota importazione documento');
 INSERT INTO LocGridStrings_EN VALUES (850000000001, 'Document import note');
 INSERT INTO Nazione (Descrizione, SiglaEstesa, Sigla, Predefinito) VALUES

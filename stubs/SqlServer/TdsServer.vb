@@ -280,7 +280,8 @@ Public Class TdsServer
                                  ' A result whose columns are all named @parameter sets those output parameters.
                                  If rs.Names.All(Function(n) n.StartsWith("@")) Then
                                      For i As Integer = 0 To rs.Names.Count - 1
-                                         Dim p As Parameter = params.Find(Function(x) x.Name.Equals(rs.Names(i), StringComparison.OrdinalIgnoreCase))
+                                         Dim column As String = rs.Names(i)
+                                         Dim p As Parameter = params.Find(Function(x) x.Name.Equals(column, StringComparison.OrdinalIgnoreCase))
                                          If p IsNot Nothing AndAlso rs.Rows.Count > 0 Then p.Value = rs.Rows(0)(i)
                                      Next
                                  Else

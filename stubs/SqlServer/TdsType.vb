@@ -29,9 +29,15 @@ Public Class TdsType
 
     ''' <summary>
     ''' The column's type from its declared SQLite type; an INT column whose values pass Int32 is bigint.
+    ''' Microsoft.Data.Sqlite names an expression's type after its first value (INTEGER, REAL, TEXT or
+    ''' BLOB), so those go by the first value that is not NULL.
     ''' </summary>
     Public Shared Function ForColumn(Declared As String, Values As IEnumerable(Of Object)) As TdsType
         Declared = If(Declared, String.Empty).ToUpperInvariant()
+        If {"", "INTEGER", "REAL", "TEXT", "BLOB"}.Contains(Declared) Then
+            Dim first As Object = Values.FirstOrDefault(Function(v) Not TypeOf v Is DBNull)
+            Declared = If(TypeOf first Is Long, "INT", If(TypeOf first Is Double, "FLOAT", If(TypeOf first Is Byte(), "VARBINARY", "NVARCHAR")))
+        End If
         If Declared.Contains("BIGINT") Then Return New TdsType(IntN, 8)
         If Declared.Contains("SMALLINT") Then Return New TdsType(IntN, 2)
         If Declared.Contains("TINYINT") Then Return New TdsType(IntN, 1)
