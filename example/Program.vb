@@ -5,7 +5,7 @@ Module Program
 
     Sub Main(args As String())
         Dim db As New TPCommonDB.MSSQLServer.DBParameters With {
-            .Server = If(args.Length > 0, args(0), "127.0.0.1,14330"), .Database = "TPPos", .User = "sa", .Password = "tppos"}
+            .Server = args(0), .Database = "TPPos", .User = "sa", .Password = "tppos"}
 
         Using conf As New Configurazioni(db)
             Console.WriteLine("SMTP server: {0}:{1}", conf.GetConfValString(Configurazioni.TipoConf.Generiche, Configurazioni.Generiche_SMTPServer),
