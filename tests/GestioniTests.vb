@@ -6,14 +6,9 @@ Public Class GestioniTests
         _db = db
     End Sub
 
-    ''' <summary>A section of its own, shipped disabled: an encrypted '0' under its own Codice.</summary>
-    Private Sub AddSection(Codice As Gestioni.CodiciGestione)
-        _db.Exec("INSERT OR IGNORE INTO Gestioni (IDModulo, Codice, Descrizione, CodAbilitazione) VALUES (1, @p0, 'Test', ENCRYPTBYPASSPHRASE(CAST(@p0 AS NVARCHAR), '0'))", CInt(Codice))
-    End Sub
-
     <Fact>
     Public Sub EverySectionReadsDisabled()
-        AddSection(Gestioni.CodiciGestione.GestioneLotti)
+        _db.AddSection(Gestioni.CodiciGestione.GestioneLotti)
 
         Using g As New Gestioni(_db.DB)
             For Each codice As Gestioni.CodiciGestione In [Enum].GetValues(GetType(Gestioni.CodiciGestione))
@@ -24,7 +19,7 @@ Public Class GestioniTests
 
     <Fact>
     Public Sub ListsTheViewWithTheDecryptedFlag()
-        AddSection(Gestioni.CodiciGestione.GestioneLotti)
+        _db.AddSection(Gestioni.CodiciGestione.GestioneLotti)
         Dim fields As String() = {Gestioni.TableField_Codice, Gestioni.TableField_DescrModulo, Gestioni.TableField_Ordinamento}
 
         Using g As New Gestioni(_db.DB)

@@ -26,6 +26,11 @@ Public Class StandIn
         End Using
     End Function
 
+    ''' <summary>A section of the test's own, shipped disabled: an encrypted '0' under its own Codice.</summary>
+    Public Sub AddSection(Codice As Gestioni.CodiciGestione)
+        Exec("INSERT OR IGNORE INTO Gestioni (IDModulo, Codice, Descrizione, CodAbilitazione) VALUES (1, @p0, 'Test', ENCRYPTBYPASSPHRASE(CAST(@p0 AS NVARCHAR), '0'))", CInt(Codice))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         SqlConnection.ClearAllPools()
         _server.Dispose()

@@ -6,9 +6,8 @@ Public Class UtenteAbilitazioniTests
 
     Public Sub New(db As StandIn)
         _db = db
-        For Each codice As Gestioni.CodiciGestione In {Listini, Giacenze}
-            _db.Exec("INSERT OR IGNORE INTO Gestioni (IDModulo, Codice, Descrizione, CodAbilitazione) VALUES (1, @p0, 'Test', ENCRYPTBYPASSPHRASE(CAST(@p0 AS NVARCHAR), '0'))", CInt(codice))
-        Next
+        _db.AddSection(Listini)
+        _db.AddSection(Giacenze)
     End Sub
 
     Private Function NuovoUtente(Nome As String) As Integer

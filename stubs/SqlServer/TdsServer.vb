@@ -58,7 +58,8 @@ Public Class TdsServer
                             Case &H10 : reply = Login(message)
                             Case &H1 : reply = Batch(db, message)
                             Case &H3 : reply = Rpc(db, message)
-                            Case Else : reply = Token(Sub(w) Done(w, &HFD, &H20, 0))
+                            Case Else ' Attention: the request that it cancels was answered already.
+                                reply = Token(Sub(w) Done(w, &HFD, &H20, 0))
                         End Select
                     End SyncLock
                     Send(stream, reply)
