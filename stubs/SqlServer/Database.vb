@@ -108,8 +108,10 @@ Public Class Database
         Return If(TryCast(Value, Byte()), Encoding.UTF8.GetBytes(Convert.ToString(Value, Globalization.CultureInfo.InvariantCulture)))
     End Function
 
+    ''' <summary>The AES key of a passphrase; Nothing for NULL.</summary>
     Private Shared Function Key(PassPhrase As Object) As Byte()
-        Return SHA256.HashData(Bytes(PassPhrase))
+        Dim pass As Byte() = Bytes(PassPhrase)
+        Return If(pass Is Nothing, Nothing, SHA256.HashData(pass))
     End Function
 
     ''' <summary>
@@ -117,10 +119,11 @@ Public Class Database
     ''' </summary>
     Private Shared Function EncryptByPassPhrase(PassPhrase As Object, Value As Object) As Byte()
         Dim plain As Byte() = Bytes(Value)
-        If plain Is Nothing OrElse Bytes(PassPhrase) Is Nothing Then Return Nothing
+        Dim aesKey As Byte() = Key(PassPhrase)
+        If plain Is Nothing OrElse aesKey Is Nothing Then Return Nothing
         Dim result(28 + plain.Length - 1) As Byte
         RandomNumberGenerator.Fill(result.AsSpan(0, 12))
-        Using aes As New AesGcm(Key(PassPhrase), 16)
+        Using aes As New AesGcm(aesKey, 16)
             aes.Encrypt(result.AsSpan(0, 12), plain, result.AsSpan(28), result.AsSpan(12, 16))
         End Using
         Return result
@@ -131,10 +134,11 @@ Public Class Database
     ''' </summary>
     Private Shared Function DecryptByPassPhrase(PassPhrase As Object, Value As Object) As Byte()
         Dim data As Byte() = Bytes(Value)
-        If data Is Nothing OrElse data.Length < 28 OrElse Bytes(PassPhrase) Is Nothing Then Return Nothing
+        Dim aesKey As Byte() = Key(PassPhrase)
+        If data Is Nothing OrElse data.Length < 28 OrElse aesKey Is Nothing Then Return Nothing
         Dim plain(data.Length - 28 - 1) As Byte
         Try
-            Using aes As New AesGcm(Key(PassPhrase), 16)
+            Using aes As New AesGcm(aesKey, 16)
                 aes.Decrypt(data.AsSpan(0, 12), data.AsSpan(28), data.AsSpan(12, 16), plain)
             End Using
         Catch ex As AuthenticationTagMismatchException

@@ -144,18 +144,22 @@ Public Class TdsServer
         w.Write(Count)
     End Sub
 
-    Private Shared Sub ErrorToken(w As BinaryWriter, Message As String)
-        WithLength(w, &HAA, Sub(e)
-                                e.Write(50000)
-                                e.Write(CByte(1))
-                                e.Write(CByte(16))
-                                e.Write(CUShort(Message.Length))
-                                e.Write(Encoding.Unicode.GetBytes(Message))
-                                BVarChar(e, "SqlServer")
-                                BVarChar(e, String.Empty)
-                                e.Write(1)
-                            End Sub)
-    End Sub
+    ''' <summary>An ERROR token, so that the caller gets a SqlException, and the DONE that ends the request.</summary>
+    Private Shared Function Failure(Message As String, DoneType As Byte) As Byte()
+        Return Token(Sub(w)
+                         WithLength(w, &HAA, Sub(e)
+                                                 e.Write(50000)
+                                                 e.Write(CByte(1))
+                                                 e.Write(CByte(16))
+                                                 e.Write(CUShort(Message.Length))
+                                                 e.Write(Encoding.Unicode.GetBytes(Message))
+                                                 BVarChar(e, "SqlServer")
+                                                 BVarChar(e, String.Empty)
+                                                 e.Write(1)
+                                             End Sub)
+                         Done(w, DoneType, &H2, 0)
+                     End Sub)
+    End Function
 
     Private Shared Sub Result(w As BinaryWriter, rs As Database.ResultSet, DoneType As Byte)
         w.Write(CByte(&H81))
@@ -230,10 +234,7 @@ Public Class TdsServer
                              Done(w, &HFD, &H10, affected)
                          End Sub)
         Catch ex As Exception
-            Return Token(Sub(w)
-                             ErrorToken(w, ex.Message)
-                             Done(w, &HFD, &H2, 0)
-                         End Sub)
+            Return Failure(ex.Message, &HFD)
         End Try
     End Function
 
@@ -305,10 +306,7 @@ Public Class TdsServer
                              Done(w, &HFE, &H10, affected)
                          End Sub)
         Catch ex As Exception
-            Return Token(Sub(w)
-                             ErrorToken(w, ex.Message)
-                             Done(w, &HFE, &H2, 0)
-                         End Sub)
+            Return Failure(ex.Message, &HFE)
         End Try
     End Function
 #End Region
