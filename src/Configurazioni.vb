@@ -638,7 +638,12 @@ Public Class Configurazioni
         ' The whole table is loaded once, and every getter reads from this in-memory copy. Changes
         ' made to the table by other processes are not seen until a new instance is created.
         ' Changes made through UpdItem are seen, because it updates the copy as well.
-        _dtConfigurazioni = Me.ItemList()
+        Try
+            _dtConfigurazioni = Me.ItemList()
+        Catch
+            _DBConn.Dispose()
+            Throw
+        End Try
 
     End Sub
 
@@ -648,9 +653,9 @@ Public Class Configurazioni
 
                 If _DBConn.State = ConnectionState.Open Then
                     _DBConn.Close()
-                    _DBConn.Dispose()
-                    _DBConn = Nothing
                 End If
+                _DBConn.Dispose()
+                _DBConn = Nothing
 
                 If _dtConfigurazioni IsNot Nothing Then
                     _dtConfigurazioni.Dispose()

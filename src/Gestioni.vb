@@ -172,9 +172,9 @@ Public Class Gestioni : Implements IDisposable
             If disposing Then
                 If _DBConn.State = ConnectionState.Open Then
                     _DBConn.Close()
-                    _DBConn.Dispose()
-                    _DBConn = Nothing
                 End If
+                _DBConn.Dispose()
+                _DBConn = Nothing
             End If
         End If
         disposedValue = True

@@ -101,7 +101,12 @@ Public Class InfoComuni : Implements IDisposable
         End With
 
         ' The cache holds only these four columns, so OnMemoryItemList returns only these.
-        _dtInfoComuni = ItemList({TableField_ID, TableField_CodTipo, TableField_Codice, TableField_Descrizione})
+        Try
+            _dtInfoComuni = ItemList({TableField_ID, TableField_CodTipo, TableField_Codice, TableField_Descrizione})
+        Catch
+            _DBConn.Dispose()
+            Throw
+        End Try
     End Sub
 
     Private disposedValue As Boolean ' Per rilevare chiamate ridondanti
@@ -111,9 +116,9 @@ Public Class InfoComuni : Implements IDisposable
             If disposing Then
                 If _DBConn.State = ConnectionState.Open Then
                     _DBConn.Close()
-                    _DBConn.Dispose()
-                    _DBConn = Nothing
                 End If
+                _DBConn.Dispose()
+                _DBConn = Nothing
 
                 If Not _dtInfoComuni Is Nothing Then
                     _dtInfoComuni.Dispose()

@@ -67,7 +67,12 @@ Public Class LocGridStrings : Implements IDisposable
             _DBConn = .OpenDBConn(DBParams, 400, 120)
         End With
 
-        _dtLocGridStrings = ItemList
+        Try
+            _dtLocGridStrings = ItemList
+        Catch
+            _DBConn.Dispose()
+            Throw
+        End Try
     End Sub
 
     Private disposedValue As Boolean ' Per rilevare chiamate ridondanti
@@ -77,9 +82,9 @@ Public Class LocGridStrings : Implements IDisposable
             If disposing Then
                 If _DBConn.State = ConnectionState.Open Then
                     _DBConn.Close()
-                    _DBConn.Dispose()
-                    _DBConn = Nothing
                 End If
+                _DBConn.Dispose()
+                _DBConn = Nothing
 
                 If Not _dtLocGridStrings Is Nothing Then
                     _dtLocGridStrings = Nothing

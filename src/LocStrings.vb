@@ -857,9 +857,14 @@ Public Class LocStrings
 
         ' ItemList reads _strTableName, so this load has to come after the Select Case above. All
         ' texts are read once, here. Rows changed in the database later are not seen until a new
-        ' instance is built. There is no Try in New, so a failure to open the connection or to
-        ' read the table leaves the constructor with that exception.
-        _dtLocStrings = ItemList(Nothing, Nothing)
+        ' instance is built. A failure to open the connection or to read the table leaves the
+        ' constructor with that exception, and a failed read disposes the connection first.
+        Try
+            _dtLocStrings = ItemList(Nothing, Nothing)
+        Catch
+            _DBConn.Dispose()
+            Throw
+        End Try
     End Sub
 
 #Region " IDisposable Support "
@@ -875,12 +880,12 @@ Public Class LocStrings
         ' The guard makes repeated Dispose calls do nothing.
         If Not Me.disposedValue Then
             If disposing Then
-                ' The connection is closed, disposed and cleared only when it is still open.
+                ' The connection is closed when it is still open, and disposed and cleared in any state.
                 If Me._DBConn.State = ConnectionState.Open Then
                     Me._DBConn.Close()
-                    Me._DBConn.Dispose()
-                    Me._DBConn = Nothing
                 End If
+                Me._DBConn.Dispose()
+                Me._DBConn = Nothing
 
                 ' After this GetText returns "" for every code and logs a warning each time.
                 If Not Me._dtLocStrings Is Nothing Then Me._dtLocStrings = Nothing

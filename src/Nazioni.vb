@@ -82,7 +82,12 @@ Public Class Nazioni
         _DBConn = ms.OpenDBConn(DBParams, 400, 120)
         ms = Nothing
 
-        Me._dtNazioni = Me.ItemList()
+        Try
+            Me._dtNazioni = Me.ItemList()
+        Catch
+            Me._DBConn.Dispose()
+            Throw
+        End Try
     End Sub
 
 #Region "IDisposable Support"
@@ -94,9 +99,9 @@ Public Class Nazioni
             If disposing Then
                 If _DBConn.State = ConnectionState.Open Then
                     Me._DBConn.Close()
-                    Me._DBConn.Dispose()
-                    Me._DBConn = Nothing
                 End If
+                Me._DBConn.Dispose()
+                Me._DBConn = Nothing
 
                 If Not Me._dtNazioni Is Nothing Then
                     Me._dtNazioni.Dispose()

@@ -236,9 +236,9 @@ Public Class ToolbarComandi
             If disposing Then
                 If Me._DBConn.State = ConnectionState.Open Then
                     Me._DBConn.Close()
-                    Me._DBConn.Dispose()
-                    Me._DBConn = Nothing
                 End If
+                Me._DBConn.Dispose()
+                Me._DBConn = Nothing
             End If
         End If
         Me.disposedValue = True

@@ -125,10 +125,11 @@ Public Class UtenteAbilitazioni
         With dr
             If IsDBNull(.Item(TableField_CodAbilitazioneEncoded)) OrElse
                 .Item(TableField_CodAbilitazioneEncoded) Is Nothing Then
-                ' A missing value reads as False, and accepting the row keeps this default
-                ' from being saved as a user change.
+                ' A missing value reads as False. Accepting an unchanged row keeps this default
+                ' from being saved as a user change; a row already edited keeps its edits.
+                Dim Modificata As Boolean = .RowState <> DataRowState.Unchanged
                 .Item(TableField_CodAbilitazioneEncoded) = False
-                .AcceptChanges()
+                If Not Modificata Then .AcceptChanges()
 
             End If
 
@@ -142,9 +143,9 @@ Public Class UtenteAbilitazioni
 
         dr = Me._dtAbilitazioniUtente.Rows.Find(CodiceGestione.ToString("D"))
 
-        ' An equal value leaves the row untouched, so it is not picked up by AddItems. The row
-        ' for the section must already be loaded, or dr is Nothing.
-        If CBool(dr.Item(TableField_CodAbilitazioneEncoded)) = CodAbilitazione Then Exit Sub
+        ' An equal value, with a missing one read as False, leaves the row untouched, so it is
+        ' not picked up by AddItems. The row for the section must already be loaded, or dr is Nothing.
+        If Me.GetCodAbilitazione(CodiceGestione) = CodAbilitazione Then Exit Sub
         dr.Item(TableField_CodAbilitazioneEncoded) = CodAbilitazione
 
     End Sub
@@ -173,7 +174,11 @@ Public Class UtenteAbilitazioni
             End If
         Else
             dr = Me._dtAbilitazioniUtente.Rows.Find(CodiceGestione.ToString("D"))
-            Flags = dr.Item(TableField_Flags).ToString.Split(CChar("|"))
+            If dr Is Nothing Then
+                Flags = {}
+            Else
+                Flags = dr.Item(TableField_Flags).ToString.Split(CChar("|"))
+            End If
             dr = Nothing
         End If
 
@@ -219,7 +224,7 @@ Public Class UtenteAbilitazioni
         With ItemRow
             Item.IDUtente = CInt(.Item(TableField_IDUtente))
             Item.IDGestione = CInt(.Item(TableField_IDGestione))
-            Item.Abilitazione = CBool(.Item(TableField_CodAbilitazioneEncoded))
+            Item.Abilitazione = Not IsDBNull(.Item(TableField_CodAbilitazioneEncoded)) AndAlso CBool(.Item(TableField_CodAbilitazioneEncoded))
             ' Trimming before the split keeps surrounding blanks out of the first and last
             ' flag.
             Item.Flags = .Item(TableField_Flags).ToString.Trim.Split(CChar("|"))
@@ -245,13 +250,12 @@ Public Class UtenteAbilitazioni
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
-                ' The connection is closed only if it is still open. The object counts as
-                ' disposed either way.
+                ' The connection is closed only if it is still open, and disposed either way.
                 If Me._DBConn.State = ConnectionState.Open Then
                     Me._DBConn.Close()
-                    Me._DBConn.Dispose()
-                    Me._DBConn = Nothing
                 End If
+                Me._DBConn.Dispose()
+                Me._DBConn = Nothing
             End If
         End If
         Me.disposedValue = True

@@ -71,6 +71,27 @@ Public Class UtenteAbilitazioniTests
     End Sub
 
     <Fact>
+    Public Sub SectionsWithoutAUserRowReadAsDisabledAndKeepFlagEdits()
+        Dim id As Integer = NuovoUtente("senza righe")
+        Using ab As New UtenteAbilitazioni(_db.DB)
+            ab.InitCacheAbilitazioniUtente(id)
+            ' FatturaPA is not among the database's sections, so the cache has no row for it.
+            Assert.Equal(String.Empty, ab.GetFlagGestione(Gestioni.CodiciGestione.FatturaPA, 0))
+            ab.SetFlagGestione(Listini, 0, "a")
+            Assert.False(ab.GetCodAbilitazione(Listini))
+            ab.SetFlagGestione(Giacenze, 0, "g")
+            ab.SetCodAbilitazione(Giacenze, False)
+            ab.AddItems()
+        End Using
+        Using ab As New UtenteAbilitazioni(_db.DB)
+            ab.InitCacheAbilitazioniUtente(id)
+            Assert.Equal("a", ab.GetFlagGestione(Listini, 0))
+            Assert.Equal("g", ab.GetFlagGestione(Giacenze, 0))
+            Assert.False(ab.GetCodAbilitazione(Giacenze))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WithoutCacheReadsFlagsFromTheView()
         Dim id As Integer = NuovoUtente("vista")
         Using ab As New UtenteAbilitazioni(_db.DB)

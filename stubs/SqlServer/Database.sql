@@ -96,7 +96,7 @@ INSERT INTO StoredProcedure VALUES ('uspInsUtenteAbilitazione', '
     SELECT TimeStampCol AS "@TimeStampCol" FROM Utente_Abilitazioni WHERE IDUtente = @IDUtente AND IDGestione = @IDGestione;');
 
 INSERT INTO StoredProcedure VALUES ('uspGetUtenteAbilitazioni', '
-    SELECT @IDUtente AS IDUtente, g.IDGestione, g.Codice AS CodGestione, COALESCE(ua.CodAbilitazione, 0) AS CodAbilitazioneEncoded,
+    SELECT @IDUtente AS IDUtente, g.IDGestione, g.Codice AS CodGestione, ua.CodAbilitazione AS CodAbilitazioneEncoded,
         ua.Flags, ua.TimeStampCol
         FROM Gestioni g LEFT JOIN Utente_Abilitazioni ua ON ua.IDGestione = g.IDGestione AND ua.IDUtente = @IDUtente
         ORDER BY g.Codice;');
