@@ -225,7 +225,7 @@ Public Class Utenti
 
     ' Questo codice è aggiunto da Visual Basic per implementare in modo corretto il modello Disposable.
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' Non modificare questo codice. Inserire il codice di pulitura in Dispose(bool disposing).
+        ' Non modificare questo codice. Inserire il codice di pulitura in Dispose(disposing As Boolean).
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
