@@ -42,9 +42,9 @@ Public Class LocGridStrings : Implements IDisposable
     ''' table.
     ''' </summary>
     Function GetText(Codice As Long) As String
-        Dim strTeso As String = _dtLocGridStrings(Codice).ToString.Trim
-        If String.IsNullOrEmpty(strTeso) Then strTeso = String.Empty
-        Return strTeso
+        Dim strTesto As String = _dtLocGridStrings(Codice).ToString.Trim
+        If String.IsNullOrEmpty(strTesto) Then strTesto = String.Empty
+        Return strTesto
     End Function
 #End Region
 
