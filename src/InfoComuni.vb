@@ -21,8 +21,7 @@ Public Class InfoComuni : Implements IDisposable
     ''' caller do not reach the cache.
     ''' </summary>
     Function OnMemoryItemList(Optional Filter As String = Nothing, Optional Sort As String = Nothing) As DataTable
-        Dim dt As New DataTable
-        dt = _dtInfoComuni.Clone
+        Dim dt As DataTable = _dtInfoComuni.Clone
         ' With English localization the copy is named InfoComuni_EN.
         dt.TableName = _strTableName
 

@@ -170,14 +170,14 @@ Public Class UtenteAbilitazioni
             If Value Is Nothing OrElse IsDBNull(Value) Then
                 Flags = {}
             Else
-                Flags = TPCommon.Stringhe.Decode(Value.ToString).Split(CChar("|"))
+                Flags = TPCommon.Stringhe.Decode(Value.ToString).Split("|"c)
             End If
         Else
             dr = Me._dtAbilitazioniUtente.Rows.Find(CodiceGestione.ToString("D"))
             If dr Is Nothing Then
                 Flags = {}
             Else
-                Flags = dr.Item(TableField_Flags).ToString.Split(CChar("|"))
+                Flags = dr.Item(TableField_Flags).ToString.Split("|"c)
             End If
             dr = Nothing
         End If
@@ -201,7 +201,7 @@ Public Class UtenteAbilitazioni
 
         drIns = Me._dtAbilitazioniUtente.Rows.Find(CodiceGestione.ToString("D"))
 
-        Flags = drIns.Item(TableField_Flags).ToString.Split(CChar("|"))
+        Flags = drIns.Item(TableField_Flags).ToString.Split("|"c)
 
         If Index > Flags.GetUpperBound(0) Then
             ' Growing the array leaves the new slots empty, so with flags "a|b", Index 3 and
@@ -227,7 +227,7 @@ Public Class UtenteAbilitazioni
             Item.Abilitazione = Not IsDBNull(.Item(TableField_CodAbilitazioneEncoded)) AndAlso CBool(.Item(TableField_CodAbilitazioneEncoded))
             ' Trimming before the split keeps surrounding blanks out of the first and last
             ' flag.
-            Item.Flags = .Item(TableField_Flags).ToString.Trim.Split(CChar("|"))
+            Item.Flags = .Item(TableField_Flags).ToString.Trim.Split("|"c)
         End With
 
         Return Item
